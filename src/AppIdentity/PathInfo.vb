@@ -21,7 +21,7 @@ Friend Module PathInfo
             Dim q As String = StringTable.GetString(315484114 Xor 315488020)
             ' Any failure here, such as a missing key or value, is swallowed. The result then
             ' stays String.Empty and the directory check is skipped.
-            o = Win32Wrappers.MyHost.RegistryRoot.Registry.LocalMachine.OpenSubKey(q).GetValue(StringTable.GetString(-815354655 Xor -815350347)).ToString()
+            o = My.Computer.Registry.LocalMachine.OpenSubKey(q).GetValue(StringTable.GetString(-815354655 Xor -815350347)).ToString()
             If Not Directory.Exists(o) Then
                 ' The registry named a folder that does not exist, so the public documents folder
                 ' is used.

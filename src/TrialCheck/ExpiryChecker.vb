@@ -17,7 +17,7 @@ Module ExpiryChecker
 
         Try
             For Each address As String In addressList
-                If Win32Wrappers.MyHost.RegistryRoot.Network.Ping(address, 1500) Then
+                If My.Computer.Network.Ping(address, 1500) Then
                     Return True
                 End If
             Next
