@@ -239,7 +239,7 @@ Namespace MacroPgLetter
 
                 ' The first match is removed on each pass, so the loop ends once none is left.
                 While InStr(myStr, CharStr) > 0
-                    myStr = myStr.Remove(myStr.IndexOf(CharStr), L)
+                    myStr = myStr.Remove(InStr(myStr, CharStr) - 1, L)
                     occurrences += 1
                 End While
 
