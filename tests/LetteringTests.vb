@@ -40,6 +40,7 @@ Public Class LetteringTests
         Assert.True(LetteringMarco(Params()))
         Assert.Single(Drawing.ToolList)
         Assert.Equal(20, Drawing.OperationList.Count)
+        Assert.All(Drawing.OperationList, Sub(o) Assert.Single(o.Chains))
     End Sub
 
     <Fact>
@@ -71,7 +72,7 @@ Public Class LetteringTests
 
     <Fact>
     Public Sub Lettering_MacroMarker_DrawsFixedTextThenShiftedDigits()
-        Pick("10 20 0")
+        Pick("10 20 0", "10 20 0")
         Assert.True(Lettering(Params("AB<i>", True)))
         Dim fixedText = Drawing.OperationList.First()
         Assert.Equal({"1234", "10", "1", "2", "3", "4", "5", "6", "7", "8", "9"}, Drawing.OperationList.Select(Function(o) o.NCIName))
@@ -80,6 +81,8 @@ Public Class LetteringTests
         ' Two characters before the marker, each half the font height of 5.
         Assert.All(Drawing.OperationList.Skip(1), Sub(o) Assert.Equal(15.0, o.Chains.Single().Entity.Position.x))
         Assert.Equal(1, OccurrenceCount)
+        Assert.True(Lettering(Params("AB<i>", True)))
+        Assert.Equal(Drawing.OperationList.Take(11).Select(Function(o) o.Chains.Length), Drawing.OperationList.Skip(11).Select(Function(o) o.Chains.Length))
     End Sub
 
     <Fact>

@@ -119,7 +119,11 @@ Namespace MacroPgLetter
 
 
                     ' The main level is set before CreateLetters so the new letters land on
-                    ' _defLevel, which ChainAll then reads back.
+                    ' _defLevel, which ChainAll then reads back. A level that holds earlier
+                    ' geometry is passed over, ten at a time.
+                    Do While SearchManager.IsAnyGeometry(_defLevel)
+                        _defLevel += 10
+                    Loop
                     LevelsManager.SetMainLevel(_defLevel)
                     LevelsManager.SetLevelName(_defLevel, "刻字")
                     If GeometryUtility.LetterCreationManager.CreateLetters(LetterParam1) Then
@@ -170,10 +174,12 @@ Namespace MacroPgLetter
                     LetterParam2.StartingPoint = Tw_selpnt
 
                     For i As Integer = 0 To 9
-                        ' Each digit goes on its own level, 10 to 19, so ChainAll picks up only
-                        ' that digit. _defLevel must stay outside this range or the fixed text
-                        ' would be chained with a digit.
+                        ' Each digit goes on its own empty level, 10 to 19, or ten up while one
+                        ' holds geometry, so ChainAll picks up only that digit.
                         Dim level As Integer = 10 + i
+                        Do While SearchManager.IsAnyGeometry(level)
+                            level += 10
+                        Loop
                         Dim _offsetLevel As Integer = i
                         LevelsManager.SetMainLevel(level)
                         LevelsManager.SetLevelName(level, CStr(i))
@@ -361,7 +367,11 @@ Namespace MacroPgLetter
                 LetterParam2.StartingPoint = SelPnt
 
                 For i As Integer = 0 To 9
+                    ' A level that holds earlier digits is passed over, ten at a time.
                     Dim level As Integer = 10 + i
+                    Do While SearchManager.IsAnyGeometry(level)
+                        level += 10
+                    Loop
                     Dim _offsetLevel As Integer = i
                     LevelsManager.SetMainLevel(level)
                     LevelsManager.SetLevelName(level, CStr(i))
