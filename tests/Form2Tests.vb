@@ -27,6 +27,7 @@ Public Class Form2Tests
         form.txtToolRpm.Text = "8000"
         form.txtToolFeed.Text = "300"
         form.txtCutType.Text = "2"
+        form.txtHighZ.Text = "2"
         form.txtLowZ.Text = "-0.1"
         form.txtStep.Text = "0.05"
     End Sub
@@ -39,7 +40,7 @@ Public Class Form2Tests
         Assert.True(p._success)
         Assert.Equal(DIC_FONTS("Solid"), p._fonttype)
         Assert.Equal(DIC_TOOLS.Keys(21), DIC_TOOLS.Single(Function(t) t.Value = p._tooltype).Key)
-        Assert.Equal({5, 1.5, 0.2, 8000, 300, -0.1, 0.05}, {p._fontheight, p._fontspacing, p._tooldim, p._toolRMP, p._toolFeed, p._zMin, p._cutstep})
+        Assert.Equal({5, 1.5, 0.2, 8000, 300, 2, -0.1, 0.05}, {p._fontheight, p._fontspacing, p._tooldim, p._toolRMP, p._toolFeed, p._zMax, p._zMin, p._cutstep})
         Assert.Equal({2, 7, 2}, {p._letteralign, p._toolnumber, p._cuttype})
         Assert.Equal("SN<i>", p._lettertext)
         Assert.True(p._letterBolMacro)

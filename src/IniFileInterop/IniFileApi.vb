@@ -19,8 +19,7 @@ Module IniFileApi
     Public Declare Function WritePrivateProfileStringA Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal p0 As String, ByVal p1 As String, ByVal p2 As String, ByVal p3 As String) As Integer
 
     ''' <summary>
-    ''' Evaluated once, when the module is first used. It depends on PathInfo.BaseDataPath, so it
-    ''' inherits an empty documents root if the registry lookup failed.
+    ''' Evaluated once, when the module is first used. It depends on PathInfo.BaseDataPath.
     ''' </summary>
     Public ConfigFilePath As String = PathInfo.BaseDataPath & StringTable.GetString(-1574368236 Xor -1574370572) & PathInfo.AssemblyName & StringTable.GetString(-(-390185158) Xor 390188576)
 
@@ -37,8 +36,9 @@ Module IniFileApi
     End Function
     '写入ini文件的值
     Public Function WriteIniValue(ByVal o As String, ByVal q As String, ByVal x As String, ByVal y As String) As Long
-        ' Nonzero means the write succeeded; zero means it failed.
+        ' Nonzero means the write succeeded; zero means it failed, and that throws.
         Dim z As Long = WritePrivateProfileStringA(o, q, x, y)
+        If z = 0 Then Throw New System.ComponentModel.Win32Exception()
         Return z
     End Function
     '将字符串转换为布尔类型，数值1返回True，如果是其他值，返回False。

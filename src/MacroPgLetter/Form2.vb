@@ -17,6 +17,7 @@ Public Class Form2
     Friend txtToolRpm As New TextBox
     Friend txtToolFeed As New TextBox
     Friend txtCutType As New TextBox
+    Friend txtHighZ As New TextBox
     Friend txtLowZ As New TextBox
     Friend txtStep As New TextBox
     Friend btnOK As New Button With {.Text = "确定", .DialogResult = DialogResult.OK}
@@ -34,8 +35,8 @@ Public Class Form2
         cboAlign.SelectedIndex = 0
         cboTool.SelectedIndex = 0
 
-        Dim labels As String() = {"字体", "字高", "字距", "文字", "对齐", "", "刀具类型", "刀具编号", "刀具直径", "转速", "进给", "加工方式 (1 粗加工, 2 补正再加工, 其他 粗精加工)", "最低 Z", "Z 步距"}
-        Dim fields As Control() = {cboFont, txtHeight, txtSpacing, txtText, cboAlign, chkMacro, cboTool, txtToolNumber, txtToolDim, txtToolRpm, txtToolFeed, txtCutType, txtLowZ, txtStep}
+        Dim labels As String() = {"字体", "字高", "字距", "文字", "对齐", "", "刀具类型", "刀具编号", "刀具直径", "转速", "进给", "加工方式 (1 粗加工, 2 补正再加工, 其他 粗精加工)", "最高 Z", "最低 Z", "Z 步距"}
+        Dim fields As Control() = {cboFont, txtHeight, txtSpacing, txtText, cboAlign, chkMacro, cboTool, txtToolNumber, txtToolDim, txtToolRpm, txtToolFeed, txtCutType, txtHighZ, txtLowZ, txtStep}
         Dim grid As New TableLayoutPanel With {.ColumnCount = 2, .AutoSize = True}
         For i As Integer = 0 To fields.Length - 1
             fields(i).Width = 200
@@ -60,6 +61,7 @@ Public Class Form2
             txtToolRpm.Text = CStr(saved._toolRMP)
             txtToolFeed.Text = CStr(saved._toolFeed)
             txtCutType.Text = CStr(saved._cuttype)
+            txtHighZ.Text = CStr(saved._zMax)
             txtLowZ.Text = CStr(saved._zMin)
             txtStep.Text = CStr(saved._cutstep)
         End If
@@ -84,6 +86,7 @@ Public Class Form2
             AssPrm._toolRMP = CDbl(txtToolRpm.Text)
             AssPrm._toolFeed = CDbl(txtToolFeed.Text)
             AssPrm._cuttype = CInt(txtCutType.Text)
+            AssPrm._zMax = CDbl(txtHighZ.Text)
             AssPrm._zMin = CDbl(txtLowZ.Text)
             AssPrm._cutstep = CDbl(txtStep.Text)
             AssPrm._success = AssPrm._lettertext <> ""

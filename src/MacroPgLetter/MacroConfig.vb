@@ -78,12 +78,12 @@ Public Module MacroConfig
 	''' </summary>
 	Public Function Set_CfgParams(FormAss as AssParams) As Boolean
 
-		' LetterText, LetterAlign and HighZ are not written here, so the file keeps their earlier
-		' values.
 		Try
 			IniFileApi.WriteIniValue("Letter", "FontType", CStr(FormAss._fonttype), IniFileApi.ConfigFilePath)
 			IniFileApi.WriteIniValue("Letter", "FontHeight", CStr(FormAss._fontheight), IniFileApi.ConfigFilePath)
 			IniFileApi.WriteIniValue("Letter", "FontSpacing", CStr(FormAss._fontspacing), IniFileApi.ConfigFilePath)
+			IniFileApi.WriteIniValue("Letter", "LetterText", FormAss._lettertext, IniFileApi.ConfigFilePath)
+			IniFileApi.WriteIniValue("Letter", "LetterAlign", CStr(FormAss._letteralign), IniFileApi.ConfigFilePath)
 			' IsMacro is always saved as 0, whatever the form holds.
 			IniFileApi.WriteIniValue("Letter", "IsMacro", "0", IniFileApi.ConfigFilePath)
 
@@ -94,6 +94,7 @@ Public Module MacroConfig
 			IniFileApi.WriteIniValue("Tool", "ToolFeed", CStr(FormAss._toolFeed), IniFileApi.ConfigFilePath)
 
 			IniFileApi.WriteIniValue("Cut", "CutType", CStr(FormAss._cuttype), IniFileApi.ConfigFilePath)
+			IniFileApi.WriteIniValue("Cut", "HighZ", CStr(FormAss._zMax), IniFileApi.ConfigFilePath)
 			IniFileApi.WriteIniValue("Cut", "LowZ", CStr(FormAss._zMin), IniFileApi.ConfigFilePath)
 			IniFileApi.WriteIniValue("Cut", "StepZ", CStr(FormAss._cutstep), IniFileApi.ConfigFilePath)
 			Return True
