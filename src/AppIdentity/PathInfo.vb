@@ -19,8 +19,7 @@ Friend Module PathInfo
         Dim o As String = String.Empty
         Try
             Dim q As String = StringTable.GetString(315484114 Xor 315488020)
-            ' Any failure here, such as a missing key or value, is swallowed. The result then
-            ' stays String.Empty and the directory check is skipped.
+            ' A missing key or value throws, and the public documents folder is used as well.
             o = My.Computer.Registry.LocalMachine.OpenSubKey(q).GetValue(StringTable.GetString(-815354655 Xor -815350347)).ToString()
             If Not Directory.Exists(o) Then
                 ' The registry named a folder that does not exist, so the public documents folder
@@ -28,6 +27,7 @@ Friend Module PathInfo
                 o = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
             End If
         Catch ex As Exception
+            o = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
         End Try
         Return o
     End Function
