@@ -16,20 +16,20 @@ Friend Module PathInfo
 
     '读取共享文档目录，目录不存在时使用公共文档目录
     Public Function ReadDocumentsFolder() As String
-        Dim o As String = String.Empty
+        Dim folder As String = String.Empty
         Try
-            Dim q As String = StringTable.GetString(315484114 Xor 315488020)
+            Dim keyPath As String = StringTable.GetString(315484114 Xor 315488020)
             ' A missing key or value throws, and the public documents folder is used as well.
-            o = My.Computer.Registry.LocalMachine.OpenSubKey(q).GetValue(StringTable.GetString(-815354655 Xor -815350347)).ToString()
-            If Not Directory.Exists(o) Then
+            folder = My.Computer.Registry.LocalMachine.OpenSubKey(keyPath).GetValue(StringTable.GetString(-815354655 Xor -815350347)).ToString()
+            If Not Directory.Exists(folder) Then
                 ' The registry named a folder that does not exist, so the public documents folder
                 ' is used.
-                o = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
+                folder = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
             End If
         Catch ex As Exception
-            o = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
+            folder = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments)
         End Try
-        Return o
+        Return folder
     End Function
 
     Public Function GetMajorVersion() As Integer
