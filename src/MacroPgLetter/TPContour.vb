@@ -68,59 +68,59 @@ Public Module TPContour
 
 
 
-    Private Function ContourCutPara(Optional ByVal o As Integer = 0) As ContourCutParams
-        ' Only o = 2 changes the subtype. 1 and every other value both give subtype 0.
-        Dim q As Integer = 0                   'Rough & Finish 
-        If o = 1 Then
-            q = 0          'Rough加工
+    Private Function ContourCutPara(Optional ByVal cutType As Integer = 0) As ContourCutParams
+        ' Only cutType = 2 changes the subtype. 1 and every other value both give subtype 0.
+        Dim subtype As Integer = 0                   'Rough & Finish 
+        If cutType = 1 Then
+            subtype = 0          'Rough加工
         End If
-        If o = 2 Then
-            q = 4   '再加工的補正再加工
+        If cutType = 2 Then
+            subtype = 4   '再加工的補正再加工
         End If
         ' Stock left on walls and floors is 0 with the default arguments.
-        Return New ContourCutParams() With {.ContourSubtype = q, .LeaveStock = LeaveStockPara()}
+        Return New ContourCutParams() With {.ContourSubtype = subtype, .LeaveStock = LeaveStockPara()}
     End Function
 
-    Private Function LeaveStockPara(Optional ByVal o As Double = 0, Optional ByVal q As Double = 0) As LeaveStockParams
-        Return New LeaveStockParams() With {.OnWalls = o, .OnFloors = q}
+    Private Function LeaveStockPara(Optional ByVal onWalls As Double = 0, Optional ByVal onFloors As Double = 0) As LeaveStockParams
+        Return New LeaveStockParams() With {.OnWalls = onWalls, .OnFloors = onFloors}
     End Function
 #End Region
 
 
     '设定加工深度
-    Private Function LinkPare(o As Boolean, q As Double, x As Double, Optional y As Double = 0.1) As LinkingParams
-        Dim z As New LinkingParams()
-        ' CreatTPContour always passes False. When o is True, clearance, retract and feed plane
-        ' keep the LinkingParams defaults.
-        If Not o Then
-            z.Clearance = q
-            z.ClearanceIncremental = False
-            z.ClearanceOn = True
-            z.ClearanceStartEndOnly = False
+    Private Function LinkPare(keepDefaults As Boolean, clearance As Double, depth As Double, Optional topStock As Double = 0.1) As LinkingParams
+        Dim linking As New LinkingParams()
+        ' CreatTPContour always passes False. When keepDefaults is True, clearance, retract and
+        ' feed plane keep the LinkingParams defaults.
+        If Not keepDefaults Then
+            linking.Clearance = clearance
+            linking.ClearanceIncremental = False
+            linking.ClearanceOn = True
+            linking.ClearanceStartEndOnly = False
             ' Retract is absolute at 2.0, while the feed plane below is incremental at 1.0.
-            z.Retract = 2.0
-            z.RetractIncremental = False
-            z.RetractOn = True
-            z.RapidRetractOn = True
-            z.FeedPlane = 1.0
-            z.FeedPlaneIncremental = True
+            linking.Retract = 2.0
+            linking.RetractIncremental = False
+            linking.RetractOn = True
+            linking.RapidRetractOn = True
+            linking.FeedPlane = 1.0
+            linking.FeedPlaneIncremental = True
         End If
-        ' Top of stock defaults to 0.1, absolute. Depth x is also absolute.
-        z.TopStock = y
-        z.TopStockIncremental = False
-        z.Depth = x
-        z.DepthIncremental = False
-        Return z
+        ' Top of stock defaults to 0.1, absolute. Depth is also absolute.
+        linking.TopStock = topStock
+        linking.TopStockIncremental = False
+        linking.Depth = depth
+        linking.DepthIncremental = False
+        Return linking
     End Function
     '补偿参数
-    Private Function CutterCompPara(Optional ByVal o As Integer = 4) As CutterCompParams
+    Private Function CutterCompPara(Optional ByVal compType As Integer = 4) As CutterCompParams
         ' Type defaults to 4. RollCorners = Nothing sets that enum's zero value.
-        Return New CutterCompParams() With {.Type = o, .Direction = CutterCompDir.CutterCompRight, .Optimize = False, .RollCorners = Nothing, .ToTip = True}
+        Return New CutterCompParams() With {.Type = compType, .Direction = CutterCompDir.CutterCompRight, .Optimize = False, .RollCorners = Nothing, .ToTip = True}
     End Function
 
-    Private Function RampPara(Optional ByVal o As Double = Nothing) As RampParams
-        ' When o is omitted, Nothing gives a ramp depth of 0.0.
-        Return New RampParams() With {.MotionType = RampMotionType.ZigZag, .Depth = o, .PassAtFinalDepth = True}
+    Private Function RampPara(Optional ByVal depth As Double = Nothing) As RampParams
+        ' When depth is omitted, Nothing gives a ramp depth of 0.0.
+        Return New RampParams() With {.MotionType = RampMotionType.ZigZag, .Depth = depth, .PassAtFinalDepth = True}
     End Function
 
 
@@ -134,8 +134,8 @@ Public Module TPContour
         Return New ContourRemachiningParams() With {.DisplayStock = False, .RemainingStockMethod = o}
     End Function
 
-    Private Function MultiPassPara(Optional ByVal o As Boolean = False) As MultiPassParams
-        Return New MultiPassParams() With {.Enabled = o}
+    Private Function MultiPassPara(Optional ByVal enabled As Boolean = False) As MultiPassParams
+        Return New MultiPassParams() With {.Enabled = enabled}
     End Function
 
     Private Function DepthCutsPara(Optional ByVal Enabled As Boolean = False, Optional ByVal MaxRoughStep As Double = Nothing) As ContourDepthCutsParams
@@ -145,11 +145,11 @@ Public Module TPContour
 
 
     Private Function LeadInOutPara(Optional Enabled As Boolean = False, Optional EntryitAtMidpoint As Boolean = False) As LeadInOutParams
-        Dim x As LeadInOutParams = New LeadInOutParams
+        Dim leadInOut As LeadInOutParams = New LeadInOutParams
         ' When disabled, only Enabled is set and every other field keeps its default.
         If Enabled = False Then
-            x.Enabled = False
-            Return x
+            leadInOut.Enabled = False
+            Return leadInOut
         Else
             Dim LiO As New LeadInOutEntryExitParams
             LiO.Enabled = True
@@ -165,17 +165,17 @@ Public Module TPContour
             Cntr.Enabled = False
             Cntr.Extend = True
             Cntr.Length = 1
-            x.Enabled = Enabled
-            x.EnterAtMidPt = EntryitAtMidpoint
-            x.GougeCheck = True
-            x.OverLap = 0
+            leadInOut.Enabled = Enabled
+            leadInOut.EnterAtMidPt = EntryitAtMidpoint
+            leadInOut.GougeCheck = True
+            leadInOut.OverLap = 0
             ' Start and end get the same extend settings, and entry and exit the same arc and line
             ' settings.
-            x.ContourStart = Cntr
-            x.ContourEnd = Cntr
-            x.Entry = LiO
-            x.Exit = LiO
-            Return x
+            leadInOut.ContourStart = Cntr
+            leadInOut.ContourEnd = Cntr
+            leadInOut.Entry = LiO
+            leadInOut.Exit = LiO
+            Return leadInOut
         End If
     End Function
 
