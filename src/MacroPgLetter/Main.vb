@@ -81,7 +81,6 @@ Namespace MacroPgLetter
                         ' NOV_Offset is half the font height plus the spacing, e.g. height 5 and
                         ' spacing 1 give 3.5. It is kept in module state, not used here.
                         NOV_Offset = 0.5 * mps._fontheight + mps._fontspacing
-                        Dim L As Integer = IpText.Length
                         ' One less than the 1-based marker position is the number of characters
                         ' before the marker, e.g. "AB<i>" gives 2.
                         Sd_Offset = InStr(IpText, "<i>") - 1
@@ -416,7 +415,7 @@ Namespace MacroPgLetter
         Public Function FindKey(dic As Dictionary(Of Integer, Integer), _value As Integer) As Integer
 
             ' When no entry has the value, the default pair is returned and the key is 0.
-            Return dic.FirstOrDefault(Function(q) q.Value = _value).Key
+            Return dic.FirstOrDefault(Function(pair) pair.Value = _value).Key
         End Function
 
         ''' <summary>
@@ -564,7 +563,7 @@ Namespace MacroPgLetter
             Else
 
                 ' A declined run still reports success to Mastercam.
-                DialogManager.OK(AppIdentity.PathInfo.AssemblyName & "仅允许同时运行一个实例。 ", "")
+                DialogManager.OK(AppIdentity.PathInfo.AssemblyName & _ErrorText3, "")
                 Return success
             End If
 

@@ -27,9 +27,8 @@ Public Module TPTools
         ' A repeated name makes Add throw.
         Dim strs As String() = New String() {StringTable.GetString(-302125409 Xor -302128687), StringTable.GetString(-999221117 Xor -999221285), StringTable.GetString(444588158 Xor 444591900), StringTable.GetString(-362056292 Xor -77921582 Xor 288389154), StringTable.GetString(-(-390185158) Xor 390188978), StringTable.GetString(1194582600 << 3 Xor 966729022), StringTable.GetString(396569987 Xor 396567051), StringTable.GetString(-(-2023036603) Xor 2023037227), StringTable.GetString(-(-444713179) Xor 444712771), StringTable.GetString(-1583470923 Xor -1583470319), StringTable.GetString(-1379262713 Xor -1379266377), StringTable.GetString(-256390315 Xor -256391959), StringTable.GetString(1404337200 Xor 1404335092), StringTable.GetString(-258559458 Xor -258556464), StringTable.GetString(-358675108 Xor -358677884), StringTable.GetString(-630742600 << 6 Xor -1712823838), StringTable.GetString(2055402565 - 1629785584 Xor 425617829), StringTable.GetString(657591125 Xor 657589417), StringTable.GetString(-256390315 Xor -256386221), StringTable.GetString(-550021189 Xor -550025297), StringTable.GetString(184195494 Xor 184191416), StringTable.GetString(-(463551582) Xor -463547516), StringTable.GetString(551560622 Xor 551564700), StringTable.GetString(1882563538 Xor 1882567662), StringTable.GetString(1409259288 Xor 1409255248), StringTable.GetString(547199726 Xor 547195578), StringTable.GetString(-(1268956106) Xor -1268951978), StringTable.GetString(-1070163178 >> 2 Xor -267536727), StringTable.GetString(-256390315 Xor -256386259), StringTable.GetString(7415506 Xor 7419478)}
         Dim dict As New Dictionary(Of String, Integer)()
-        Dim num As Integer = strs.Length - 1
         Dim i As Integer = 0
-        While i <= num
+        While i <= strs.Length - 1
             ' With 30 names the values run from 0 to 29.
             dict.Add(strs(i), i)
             i += 1
