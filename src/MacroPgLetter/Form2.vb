@@ -49,13 +49,13 @@ Public Class Form2
 
         Dim saved As MacroConfig.AssParams = MacroConfig.Get_Params()
         If saved._success Then
-            cboFont.SelectedItem = DIC_FONTS.FirstOrDefault(Function(q) q.Value = saved._fonttype).Key
+            cboFont.SelectedItem = DIC_FONTS.FirstOrDefault(Function(pair) pair.Value = saved._fonttype).Key
             txtHeight.Text = CStr(saved._fontheight)
             txtSpacing.Text = CStr(saved._fontspacing)
             txtText.Text = saved._lettertext
             cboAlign.SelectedIndex = saved._letteralign
             chkMacro.Checked = saved._letterBolMacro
-            cboTool.SelectedItem = DIC_TOOLS.FirstOrDefault(Function(q) q.Value = saved._tooltype).Key
+            cboTool.SelectedItem = DIC_TOOLS.FirstOrDefault(Function(pair) pair.Value = saved._tooltype).Key
             txtToolNumber.Text = CStr(saved._toolnumber)
             txtToolDim.Text = CStr(saved._tooldim)
             txtToolRpm.Text = CStr(saved._toolRMP)
